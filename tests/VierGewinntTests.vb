@@ -46,15 +46,21 @@ Public Class VierGewinntTests
         Next
     End Sub
 
-    ''' <summary>Löst OnMouseMove oder OnMouseUp über der Mitte der Spalte aus; -1 liegt links neben dem Feld.</summary>
-    Private Sub Maus(Methode As String, Spalte As Integer)
+    ''' <summary>Mitte der Zelle auf dem Bildschirm; Spalte -1 liegt links neben dem Feld.</summary>
+    Private Function Zellmitte(Spalte As Integer, Zeile As Integer) As Point
         Dim DXY = CInt(Wert(Feld, "FeldDXY"))
-        Aufruf(Feld, Methode, New MouseEventArgs(MouseButtons.Left, 1, CInt(Wert(Feld, "FeldX0")) + Spalte * DXY + DXY \ 2, DXY, 0))
+        Return New Point(CInt(Wert(Feld, "FeldX0")) + Spalte * DXY + DXY \ 2, CInt(Wert(Feld, "FeldY0")) + (VierGewinntFeld.MaxZeile - Zeile) * DXY + DXY \ 2)
+    End Function
+
+    ''' <summary>Löst OnMouseMove oder OnMouseUp über der untersten Zelle der Spalte aus.</summary>
+    Private Sub Maus(Methode As String, Spalte As Integer)
+        Dim Mitte = Zellmitte(Spalte, 0)
+        Aufruf(Feld, Methode, New MouseEventArgs(MouseButtons.Left, 1, Mitte.X, Mitte.Y, 0))
     End Sub
 
     Private Function Pixel(Bild As Bitmap, Spalte As Integer, Zeile As Integer) As Integer
-        Dim DXY = CInt(Wert(Feld, "FeldDXY"))
-        Return Bild.GetPixel(CInt(Wert(Feld, "FeldX0")) + Spalte * DXY + DXY \ 2, CInt(Wert(Feld, "FeldY0")) + (VierGewinntFeld.MaxZeile - Zeile) * DXY + DXY \ 2).ToArgb()
+        Dim Mitte = Zellmitte(Spalte, Zeile)
+        Return Bild.GetPixel(Mitte.X, Mitte.Y).ToArgb()
     End Function
 
     Private Function Bild() As Bitmap
