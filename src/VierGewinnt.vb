@@ -168,8 +168,9 @@ Partial Public Class VierGewinnt
 
 
     Private Sub Info_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Info.Click
-        Dim dlgAbout As New InfoDialog
-        dlgAbout.ShowDialog()
+        Using dlgAbout As New InfoDialog
+            dlgAbout.ShowDialog()
+        End Using
     End Sub
 
     Private Sub Beenden_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Beenden.Click
