@@ -470,12 +470,17 @@ Public Class VierGewinntFeld
 
                 If Fill Then
                     ' Half-transparent white, so the pieces under it stay visible.
-                    g.FillPath(New SolidBrush(Color.FromArgb(128, 255, 255, 255)), Pfad)
+                    Using Pinsel As New SolidBrush(Color.FromArgb(128, 255, 255, 255))
+                        g.FillPath(Pinsel, Pfad)
+                    End Using
                 ElseIf Rand > 0 Then
-                    g.DrawPath(New Pen(Color.DarkGreen, Rand), Pfad)
+                    Using Stift As New Pen(Color.DarkGreen, Rand)
+                        g.DrawPath(Stift, Pfad)
+                    End Using
                 End If
 
             End If
+            Pfad.Dispose()
         End Sub
 
         Sub Draw(ByVal g As Graphics, ByVal FeldDXY As Integer, ByVal FeldX0 As Integer, ByVal FeldY0 As Integer, ByVal Rand As Integer)
@@ -730,7 +735,9 @@ Public Class VierGewinntFeld
                 ' Only without optimisation is the whole control filled with a gradient. Otherwise
                 ' just the clip area gets a solid brush. "stark" also draws the pieces in solid
                 ' colours.
-                e.Graphics.FillRectangle(New LinearGradientBrush(New Point(0, 0), New Point(Width, Height), Color.Blue, Color.DarkBlue), 0, 0, Width, Height)
+                Using Verlauf As New LinearGradientBrush(New Point(0, 0), New Point(Width, Height), Color.Blue, Color.DarkBlue)
+                    e.Graphics.FillRectangle(Verlauf, 0, 0, Width, Height)
+                End Using
             Else
                 e.Graphics.FillRectangle(Brushes.Blue, e.ClipRectangle)
             End If
@@ -772,9 +779,13 @@ Public Class VierGewinntFeld
                     End Select
 
                     e.Graphics.FillEllipse(Brush, R)
+                    ' Only the gradient brushes are new; the stock Brushes stay.
+                    If TypeOf Brush Is LinearGradientBrush Then Brush.Dispose()
 
                     If Zelle = ZellenStatus.SpielerMarkierungsZelle And Rand > 0 Then
-                        e.Graphics.DrawEllipse(New Pen(Color.Red, Rand), R)
+                        Using Stift As New Pen(Color.Red, Rand)
+                            e.Graphics.DrawEllipse(Stift, R)
+                        End Using
                     End If
 
                 Next
