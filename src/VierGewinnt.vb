@@ -80,7 +80,7 @@ Partial Public Class VierGewinnt
         ' Nine items match MaxRechentiefe; they must be added in this order because the click
         ' handler maps position to depth.
         For i = 1 To 9
-            mnuitm = New MenuItem("&" & i.ToString & mnuTxt, New EventHandler(AddressOf Me.RechtentiefeSetzen_Click))
+            mnuitm = New MenuItem("&" & i.ToString & mnuTxt, New EventHandler(AddressOf Me.RechentiefeSetzen_Click))
             ' Item 3 is checked by hand because the earlier SetzeRechentiefe(3) found no items to
             ' check.
             If i = 3 Then mnuitm.Checked = True
@@ -178,7 +178,7 @@ Partial Public Class VierGewinnt
     End Sub
 
 
-    Private Sub RechtentiefeSetzen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RechentiefeSetzen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim mnuItem As MenuItem, Tiefenzaehler As Integer = 1
         For Each mnuItem In Me.VorausberechnenMenu.MenuItems
             ' The depth is the clicked item's position, counted from 1.
