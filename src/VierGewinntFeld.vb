@@ -627,7 +627,7 @@ Public Class VierGewinntFeld
         EntferneMarkierung()
     End Sub
 
-    Private Sub VierGewinnt_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+    Private Sub VierGewinntFeld_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Dim Spalte As Integer
 
         If Not SpielIstFertig AndAlso CursorIstInSpalte(e.X, Spalte) Then
@@ -661,7 +661,7 @@ Public Class VierGewinntFeld
 
     End Sub
 
-    Private Sub VierGewinnt_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+    Private Sub VierGewinntFeld_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         Dim Spalte, Zeile As Integer
 
         If Not SpielIstFertig AndAlso CursorIstInSpalte(e.X, Spalte) Then
