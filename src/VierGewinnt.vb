@@ -79,7 +79,7 @@ Partial Public Class VierGewinnt
 
         ' Nine items match MaxRechentiefe; they must be added in this order because the click
         ' handler maps position to depth.
-        For i = 1 To 9
+        For i = MinRechentiefe To MaxRechentiefe
             mnuitm = New MenuItem("&" & i.ToString & mnuTxt, New EventHandler(AddressOf Me.RechentiefeSetzen_Click))
             ' Item 3 is checked by hand because the earlier SetzeRechentiefe(3) found no items to
             ' check.
